@@ -137,7 +137,9 @@ namespace activeemailcsharp
 			objSmtpServer = new AEMAILLib.SmtpServerClass();
 			objConstants = new AEMAILLib.EmailConstantsClass();
 
-			// Initialize controls
+			// Initialize controls on the first request; a postback keeps the user's choices
+			if (IsPostBack)
+				return;
 			ctlFormat.Items.Add("Plain Text");
 			ctlFormat.Items.Add("HTML");
 			ctlFormat.SelectedIndex = 0;

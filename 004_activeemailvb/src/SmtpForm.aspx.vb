@@ -32,7 +32,8 @@ Public Class SmtpForm
         objSmtpMail = New SmtpMailClass
         objSmtpServer = New SmtpServerClass
         objConstants = New EmailConstantsClass
-        ' Initialize variables
+        ' Initialize variables on the first request; a postback keeps the user's choices
+        If IsPostBack Then Return
         ctlFormat.Items.Add("Plain Text")
         ctlFormat.Items.Add("HTML")
         ctlFormat.SelectedIndex = 0
