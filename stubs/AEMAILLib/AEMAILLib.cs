@@ -55,6 +55,14 @@ namespace AEMAILLib
         public string GetErrorDescription(int code) =>
             code >= 0 && code < Descriptions.Length ? Descriptions[code] : "Unknown error code";
 
+        // Ends the session of a client, if there is one, and frees it.
+        protected void Quit(IMailService client)
+        {
+            if (client?.IsConnected == true)
+                Run(() => client.Disconnect(true));
+            client?.Dispose();
+        }
+
         // Runs an action and sets LastError to 0, or to the code of what it threw.
         protected void Run(Action action)
         {
@@ -197,17 +205,13 @@ namespace AEMAILLib
 
         public void Send(ref object mail)
         {
-            var message = ((SmtpMailClass)mail).ToMessage();
-            Run(() => (client ?? throw new ServiceNotConnectedException()).Send(message));
+            var smtpMail = (SmtpMailClass)mail;
+            Run(() => (client ?? throw new ServiceNotConnectedException()).Send(smtpMail.ToMessage()));
         }
 
         public void Disconnect()
         {
-            if (client == null)
-                return;
-            if (client.IsConnected)
-                Run(() => client.Disconnect(true));
-            client.Dispose();
+            Quit(client);
             client = null;
         }
     }
@@ -278,11 +282,7 @@ namespace AEMAILLib
 
         public void Disconnect()
         {
-            if (client == null)
-                return;
-            if (client.IsConnected)
-                Run(() => client.Disconnect(true));
-            client.Dispose();
+            Quit(client);
             client = null;
         }
     }
