@@ -108,6 +108,7 @@ namespace AEMAILLib
         readonly InternetAddressList to = new InternetAddressList(), cc = new InternetAddressList(), bcc = new InternetAddressList();
         readonly List<string> attachments = new List<string>();
         MimeMessage loaded;
+        static readonly EmailConstants Constants = new EmailConstantsClass();
 
         public SmtpMailClass() { Clear(); }
 
@@ -123,7 +124,7 @@ namespace AEMAILLib
         {
             FromAddress = FromName = Subject = Body = "";
             Encoding = BodyType = 0;
-            Priority = 2;
+            Priority = Constants.asMESSAGE_PRIORITY_MEDIUM;
             to.Clear(); cc.Clear(); bcc.Clear(); attachments.Clear();
             loaded = null;
             LastError = 0;
@@ -154,8 +155,8 @@ namespace AEMAILLib
             message.To.AddRange(to);
             message.Cc.AddRange(cc);
             message.Bcc.AddRange(bcc);
-            var text = new TextPart(BodyType == 1 ? "html" : "plain");
-            text.SetText(Encoding == 1 ? "utf-8" : "iso-8859-1", Body ?? "");
+            var text = new TextPart(BodyType == Constants.asMESSAGE_BODY_HTML ? "html" : "plain");
+            text.SetText(Encoding == Constants.asMESSAGE_ENCODING_UTF8 ? "utf-8" : "iso-8859-1", Body ?? "");
             if (attachments.Count == 0)
             {
                 message.Body = text;
