@@ -123,7 +123,8 @@ namespace AEMAILLib
         public void Clear()
         {
             FromAddress = FromName = Subject = Body = "";
-            Encoding = BodyType = 0;
+            Encoding = Constants.asMESSAGE_ENCODING_DEFAULT;
+            BodyType = Constants.asMESSAGE_BODY_PLAIN;
             Priority = Constants.asMESSAGE_PRIORITY_MEDIUM;
             to.Clear(); cc.Clear(); bcc.Clear(); attachments.Clear();
             loaded = null;

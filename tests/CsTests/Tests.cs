@@ -78,7 +78,7 @@ public class WebFormTests
     });
 
     // GETs the page, then posts its hidden fields with the given ones; returns the answer.
-    internal static string Post(string url, Dictionary<string, string> fields)
+    static string Post(string url, Dictionary<string, string> fields)
     {
         using var http = new HttpClient();
         var page = http.GetStringAsync(url).Result;
