@@ -89,10 +89,10 @@ Module Module1
 
     Private Function ReadInput(ByVal strTitle As Object, ByVal bAllowEmpty As Object) As String
         Dim strInput As String
-        Dim strFinalName As String
+        Dim strResult As String
 
         strInput = ""
-        strFinalName = ""
+        strResult = ""
 
         Console.WriteLine(strTitle)
 
@@ -104,12 +104,12 @@ Module Module1
             ' Input of one character or fewer counts as empty, so a one-letter answer is asked
             ' again, or returned as "" when empty is allowed.
             If (strInput.Length > 1) Then
-                strFinalName = strInput
+                strResult = strInput
             End If
 
-        Loop Until strFinalName <> "" Or bAllowEmpty
+        Loop Until strResult <> "" Or bAllowEmpty
 
-        ReadInput = strFinalName
+        ReadInput = strResult
     End Function
 
 End Module

@@ -7,7 +7,7 @@ Module Pop3Demo
         Dim aPop3Mail As Pop3Mail = Nothing
         Dim aConst As EmailConstants = New EmailConstantsClass()
         Dim nIndex As Integer = 0
-        Dim nOffsLimit As Integer = 0
+        Dim nTotal As Integer = 0
 
         Dim server As String
         server = ReadInput("Enter POP3 server (IP address or host name): ", False)
@@ -25,11 +25,11 @@ Module Pop3Demo
         If aPop3.LastError = 0 Then
 
             'Total Mails Count
-            nOffsLimit = aPop3.CountMessages
-            Console.WriteLine("#Messages in inbox: " & nOffsLimit.ToString)
+            nTotal = aPop3.CountMessages
+            Console.WriteLine("#Messages in inbox: " & nTotal.ToString)
 
             'Recive Emails 
-            For nIndex = 1 To nOffsLimit
+            For nIndex = 1 To nTotal
 
                 'Get Mail's Head
                 aPop3Mail = aPop3.GetEmailHeader(nIndex)
@@ -58,16 +58,16 @@ Module Pop3Demo
     'Get input from console
     Private Function ReadInput(ByVal strTitle, ByVal bAllowEmpty) As String
         Dim strInput As String = ""
-        Dim strPrev As String = ""
+        Dim strResult As String = ""
         Console.WriteLine(strTitle)
         Do
             Console.Write("  > ")
             strInput = Console.ReadLine()
             ' Only entries longer than one character are kept, so a one-character reply is ignored
             ' and, unless empty input is allowed, asked for again.
-            If strInput.Length > 1 Then strPrev = strInput
-        Loop Until (strPrev <> "" Or bAllowEmpty)
-        Return strPrev
+            If strInput.Length > 1 Then strResult = strInput
+        Loop Until (strResult <> "" Or bAllowEmpty)
+        Return strResult
     End Function
 
 End Module
